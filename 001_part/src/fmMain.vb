@@ -111,6 +111,8 @@ Public Class fmMain
             FormTmp.TmpIndex = CShort(ListView_Info.FocusedItem.Index)
         End If
         FormTmp.ShowDialog()
+        ' Disposing the reader stops its ad control's threads, which would outlive its window.
+        FormTmp.Dispose()
     End Sub
 
     Private Sub MenuItem_About_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem_About.Click

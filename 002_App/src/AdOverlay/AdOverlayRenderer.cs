@@ -7,7 +7,7 @@ using GarlaVik.WM.Net;
 using BottomSliceStyle;
 using i1x7JTCRfG7nssPsKDY;
 using Effects;
-using N2l6aN314ICGxQQZPE;
+using App.Rendering;
 using LeftSliceStyle;
 using RightSliceStyle;
 using c;
@@ -19,7 +19,6 @@ using qjYlEvhd41wNLDgmaR;
 using DCsotZbimphxBwQO44;
 using ControlCache;
 using AdModel;
-using yUIJIICeOTFEFGeT1WH;
 using bMLgr8Cr0VrpcvuO0FC;
 
 namespace AdOverlay
@@ -203,7 +202,7 @@ namespace AdOverlay
 			// The constructor starts the worker thread, so the host control must exist and be
 			// usable from here on.
 			if(control==null)
-				throw new NullReferenceException(StringResources.EdTCMIthP(5042));
+				throw new NullReferenceException(StringResources.GetString(5042));
 			hostControl = control;
 			textBrush = new System.Drawing.SolidBrush(control.ForeColor);
 			smallFont = new System.Drawing.Font(control.Font.Name, 9, System.Drawing.FontStyle.Regular);
@@ -256,10 +255,28 @@ namespace AdOverlay
 		/// </summary>
 		private void StartThread()//内部线程
 		{
-			System.Threading.Thread thread = new Thread(RunLoop);
+			System.Threading.Thread thread = new Thread(RunService);
 			isRunning = true;
 			thread.IsBackground=true;
 			thread.Start();
+		}
+		/// <summary>
+		/// A host that closes takes its control's window with it, and the Invoke of a frame under
+		/// way then throws: that frame is dropped, and the loop goes on until it is stopped.
+		/// </summary>
+		private void RunService()
+		{
+			while(isRunning)
+			{
+				try
+				{
+					RunLoop();
+				}
+				catch(InvalidOperationException)
+				{
+					Thread.Sleep(FrameDelay);
+				}
+			}
 		}
 		/// <summary>
 		/// 线程执行入口
@@ -386,7 +403,7 @@ namespace AdOverlay
 				{
 					FillBackground(g);
 					int x = textLayout.OesCoW1uJ(g ,step, Padding , height);
-					g.DrawString(StringResources.EdTCMIthP(5060)+adContent.Caption,TextFont(),TextBrush(),x,y);
+					g.DrawString(StringResources.GetString(5060)+adContent.Caption,TextFont(),TextBrush(),x,y);
 					step++;
 				}
 				displayImage = backBuffer;
@@ -539,8 +556,8 @@ namespace AdOverlay
 					}
 				}
 				// Start or Loading set from outside means new content has arrived, so the cycle
-				// ends here.
-				if(currentState == RenderState.Start  || currentState == RenderState.Loading)//被中断则退出
+				// ends here, as it does once the renderer is stopped.
+				if(currentState == RenderState.Start  || currentState == RenderState.Loading || !isRunning)//被中断则退出
 					return;
 				// After a full scroll, the switch effect plays and then scrolling resumes. The two
 				// methods keep calling each other until interrupted.

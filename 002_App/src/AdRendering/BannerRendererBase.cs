@@ -8,7 +8,7 @@ namespace AdRendering
     /// Base for the reveal effects: subclasses draw one step of a transition in Render, and
     /// DrawBanner lays out the ad itself.
     /// </summary>
-    internal abstract class BannerRendererBase : N2l6aN314ICGxQQZPE.IAdEffect
+    internal abstract class BannerRendererBase : App.Rendering.IAdEffect
     {
         ////////////////////////////////////////////////////////////////////////
         #region 抽象方法定义

@@ -14,27 +14,27 @@ namespace GradientDrawing
         {
             // Two vertices at opposite corners of the bounds define a single rectangle with a
             // colour at each end.
-            jTnSTofAN7NBxEP5Ks.NativeGdi.GradientVertex[]
-                vertices = new jTnSTofAN7NBxEP5Ks.NativeGdi.GradientVertex[2];
-            vertices[0] = new jTnSTofAN7NBxEP5Ks.NativeGdi.GradientVertex(
+            NativeMethods.NativeGdi.GradientVertex[]
+                vertices = new NativeMethods.NativeGdi.GradientVertex[2];
+            vertices[0] = new NativeMethods.NativeGdi.GradientVertex(
                 bounds.X, bounds.Y, startColor);
-            vertices[1] = new jTnSTofAN7NBxEP5Ks.NativeGdi.GradientVertex(
+            vertices[1] = new NativeMethods.NativeGdi.GradientVertex(
                 bounds.Right, bounds.Bottom, endColor);
 
-            jTnSTofAN7NBxEP5Ks.NativeGdi.GradientTriangle[]
-                triangles = new jTnSTofAN7NBxEP5Ks.NativeGdi.GradientTriangle[1];
+            NativeMethods.NativeGdi.GradientTriangle[]
+                triangles = new NativeMethods.NativeGdi.GradientTriangle[1];
             // One rectangle spanning vertex 0 to vertex 1.
-            triangles[0] = new jTnSTofAN7NBxEP5Ks.NativeGdi.GradientTriangle(0, 1);
+            triangles[0] = new NativeMethods.NativeGdi.GradientTriangle(0, 1);
 
             // While the HDC is held, the Graphics object must not be used for drawing; it is
             // released only after the native call.
             IntPtr hdc = graphics.GetHdc();
-            bool result = jTnSTofAN7NBxEP5Ks.NativeGdi.OesCoW1uJ(hdc,
+            bool result = NativeMethods.NativeGdi.OesCoW1uJ(hdc,
                 vertices, (uint)vertices.Length, triangles, (uint)triangles.Length, (uint)mode);
             // The assertion only has effect in debug builds; in release a failed fill just returns
             // false.
             System.Diagnostics.Debug.Assert(result,
-                string.Format(bMLgr8Cr0VrpcvuO0FC.StringResources.EdTCMIthP(170),
+                string.Format(bMLgr8Cr0VrpcvuO0FC.StringResources.GetString(170),
                 Marshal.GetLastWin32Error()));
             graphics.ReleaseHdc(hdc);
 

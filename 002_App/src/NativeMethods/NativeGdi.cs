@@ -22,5 +22,51 @@ namespace NativeMethods
         /// </summary>
         [DllImport("coredll.dll")]
         public static extern bool AlphaBlend(IntPtr hdcDest, int xoriginDest, int yoriginDest, int wDest, int hDest, IntPtr hdcSrc, int xoriginSrc, int yoriginSrc, int wSrc, int hSrc, AlphaBlenderCoverParam AlphaBlend);
+
+        /// <summary>
+        /// GradientFill: fills each rectangle between its two vertices' colours.
+        /// </summary>
+        [DllImport("coredll.dll", EntryPoint = "GradientFill")]
+        public static extern bool OesCoW1uJ(IntPtr hdc, GradientVertex[] vertices, uint vertexCount, GradientTriangle[] rects, uint rectCount, uint mode);
+
+        /// <summary>
+        /// Laid out as the native TRIVERTEX: each colour channel is 16 bits, a byte shifted up by 8.
+        /// </summary>
+        [StructLayout(LayoutKind.Sequential)]
+        public struct GradientVertex
+        {
+            public int X;
+            public int Y;
+            public ushort Red;
+            public ushort Green;
+            public ushort Blue;
+            public ushort Alpha;
+
+            public GradientVertex(int x, int y, System.Drawing.Color color)
+            {
+                X = x;
+                Y = y;
+                Red = (ushort)(color.R << 8);
+                Green = (ushort)(color.G << 8);
+                Blue = (ushort)(color.B << 8);
+                Alpha = (ushort)(color.A << 8);
+            }
+        }
+
+        /// <summary>
+        /// Laid out as the native GRADIENT_RECT: the indexes of its upper left and lower right vertices.
+        /// </summary>
+        [StructLayout(LayoutKind.Sequential)]
+        public struct GradientTriangle
+        {
+            public uint UpperLeft;
+            public uint LowerRight;
+
+            public GradientTriangle(uint upperLeft, uint lowerRight)
+            {
+                UpperLeft = upperLeft;
+                LowerRight = lowerRight;
+            }
+        }
     }
 }

@@ -4,11 +4,11 @@ namespace App.Rendering
 {
     internal interface IAdEffect
     {
-        void DrawImage(int x, int y, Image image, System.Drawing.Graphics imgGraphics);
+        void Render(int x, int y, Image image, System.Drawing.Graphics imgGraphics);
 
         /// <summary>
         /// Here bounds is an AdModel.AdContent; the drawing area arrives separately as rectangle.
         /// </summary>
-        void DrawItemLabel(int type, AdModel.AdContent bounds, Rectangle rectangle, System.Drawing.Graphics imgGraphics, Font fontMe, Font fontThis, System.Drawing.Brush brush);
+        void DrawBanner(int type, AdModel.AdContent bounds, Rectangle rectangle, System.Drawing.Graphics imgGraphics, Font fontMe, Font fontThis, System.Drawing.Brush brush);
     }
 }

@@ -7,6 +7,7 @@ using System.Windows.Forms;
 using AdModel;
 using AdOverlay;
 using GarlaVik.WM.Net;
+using bMLgr8Cr0VrpcvuO0FC;
 
 namespace GarlaVik.WM
 {
@@ -58,6 +59,8 @@ namespace GarlaVik.WM
             // The base font is set in InitializeComponent first, so this takes its name.
             largeFont = new Font(Font.Name, 18f, FontStyle.Regular);
             textFont = Font;
+            // The window is made on the constructing thread, so the worker's Invoke reaches it.
+            CreateHandle();
             StartAdService();
         }
 
@@ -102,7 +105,7 @@ namespace GarlaVik.WM
             // Treated as active at start. Form_Deactivate clears this only after the form events
             // are hooked.
             formActive = true;
-            Thread worker = new Thread(new ThreadStart(RunAdLoop));
+            Thread worker = new Thread(new ThreadStart(RunAdService));
             worker.IsBackground = true;
             // Set before Start so the loop's first check of running sees true.
             running = true;
@@ -148,8 +151,27 @@ namespace GarlaVik.WM
         private void OnAdClickCompleted(object sender, EventArgs e)
         {
             clickPending = false;
-            renderer.currentState = RenderState.Normal;
+            renderer.currentState = RenderState.Start;
             Enabled = true;
+        }
+
+        /// <summary>
+        /// A host that closes takes the control's window with it, and the Invoke of a pass under
+        /// way then throws: that pass ends there, and the loop goes on until Dispose stops it.
+        /// </summary>
+        private void RunAdService()
+        {
+            while (running)
+            {
+                try
+                {
+                    RunAdLoop();
+                }
+                catch (InvalidOperationException)
+                {
+                    Thread.Sleep(AdManager.GetRefreshInterval());
+                }
+            }
         }
 
         private void RunAdLoop()
@@ -203,7 +225,7 @@ namespace GarlaVik.WM
                                     {
                                         SetAdVisible(true);
                                         renderer.adContent = currentAd;
-                                        renderer.currentState = RenderState.Normal;
+                                        renderer.currentState = RenderState.Start;
                                         // Counted on every successful refresh, not only the first
                                         // time an ad is shown.
                                         currentAd.RegisterImpression();
@@ -478,7 +500,7 @@ namespace GarlaVik.WM
             {
                 Enabled = false;
                 clickPending = true;
-                renderer.currentState = RenderState.Clicked;
+                renderer.currentState = RenderState.Loading;
             }
         }
 

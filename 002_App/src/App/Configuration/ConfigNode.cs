@@ -1,0 +1,6 @@
+namespace App.Configuration
+{
+    internal class ConfigNode
+    {
+    }
+}
