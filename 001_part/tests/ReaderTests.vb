@@ -159,14 +159,17 @@ Public Class ReaderTests
     <Fact>
     Public Sub Exit_EndsTheProgram()
         Dim main As New fmMain()
+        Dim ticks As Integer = 0
         Dim timer As New Timer()
         timer.Interval = 200
+        ' The second tick ends a program that the first did not.
         AddHandler timer.Tick, Sub()
-                                   timer.Stop()
-                                   main.MenuItem_Exit.PerformClick()
+                                   ticks += 1
+                                   If ticks = 1 Then main.MenuItem_Exit.PerformClick() Else main.Close()
                                End Sub
         timer.Start()
         Application.Run(main)
-        Assert.True(main.IsDisposed)
+        timer.Stop()
+        Assert.Equal(1, ticks)
     End Sub
 End Class
