@@ -23,17 +23,25 @@ public class RendererTests
     }
 
     /// <summary>
-    /// Plays a new ad on a renderer over a 240 by 48 control and waits until the transition ends.
+    /// A renderer over a 240 by 48 control on the shown form.
+    /// </summary>
+    static AdOverlayRenderer Renderer(Form form)
+    {
+        Control host = new Control();
+        host.Size = new Size(240, 48);
+        form.Controls.Add(host);
+        form.Show();
+        return new AdOverlayRenderer(host);
+    }
+
+    /// <summary>
+    /// Plays a new ad on a renderer and waits until the transition ends.
     /// </summary>
     static RenderState Play(AdContent ad, Action<AdOverlayRenderer> check)
     {
         using (Form form = new Form())
         {
-            Control host = new Control();
-            host.Size = new Size(240, 48);
-            form.Controls.Add(host);
-            form.Show();
-            AdOverlayRenderer renderer = new AdOverlayRenderer(host);
+            AdOverlayRenderer renderer = Renderer(form);
             renderer.adContent = ad;
             renderer.currentState = RenderState.Start;
             Assert.True(Ui.PumpUntil(() => renderer.currentState != RenderState.Start));
@@ -72,11 +80,7 @@ public class RendererTests
         ad.Caption = "短";
         using (Form form = new Form())
         {
-            Control host = new Control();
-            host.Size = new Size(240, 48);
-            form.Controls.Add(host);
-            form.Show();
-            AdOverlayRenderer renderer = new AdOverlayRenderer(host);
+            AdOverlayRenderer renderer = Renderer(form);
             renderer.adContent = ad;
             renderer.currentState = RenderState.Loading;
             Assert.True(Ui.PumpUntil(() => renderer.displayImage != null));

@@ -70,12 +70,7 @@ namespace GarlaVik.WM.Net
             }
             if (answer.ContainsKey("Message"))
             {
-                GetAdFailEventArgs args = new GetAdFailEventArgs();
-                args.SetMessage(answer["Message"]);
-                if (GetAdFailed != null)
-                {
-                    GetAdFailed(null, args);
-                }
+                Raise(GetAdFailed, answer["Message"]);
                 return AdRequestResult.Success;
             }
             EQAVqtDEd = Value(answer, "Network");
@@ -104,12 +99,7 @@ namespace GarlaVik.WM.Net
             {
                 return true;
             }
-            if (ShowedLogFailed != null)
-            {
-                ShowedLogFailEventArgs args = new ShowedLogFailEventArgs();
-                args.SetMessage(answer["Message"]);
-                ShowedLogFailed(null, args);
-            }
+            Raise(ShowedLogFailed, answer["Message"]);
             return false;
         }
 
@@ -151,12 +141,7 @@ namespace GarlaVik.WM.Net
                 opener.Start();
                 return true;
             }
-            if (ClickedLogFailed != null)
-            {
-                ClickedLogFailEventArgs args = new ClickedLogFailEventArgs();
-                args.SetMessage(answer["Message"]);
-                ClickedLogFailed(null, args);
-            }
+            Raise(ClickedLogFailed, answer["Message"]);
             return false;
         }
 
@@ -172,13 +157,18 @@ namespace GarlaVik.WM.Net
             }
             catch (WebException e)
             {
-                if (ConnectFailed != null)
-                {
-                    ConnectFailEventArgs args = new ConnectFailEventArgs();
-                    args.SetMessage(e.Message);
-                    ConnectFailed(null, args);
-                }
+                Raise(ConnectFailed, e.Message);
                 return null;
+            }
+        }
+
+        private static void Raise<T>(EventHandler<T> handler, string message) where T : AdFailEventArgs, new()
+        {
+            if (handler != null)
+            {
+                T args = new T();
+                args.SetMessage(message);
+                handler(null, args);
             }
         }
 
