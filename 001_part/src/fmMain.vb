@@ -17,8 +17,9 @@ Public Class fmMain
     End Sub
 
     ''' <summary>
-    ''' The first record only creates the single Title column and never becomes a row; every later
-    ''' record becomes one row, its "§"-separated fields trimmed into columns by position.
+    ''' The first record only creates the Title column and never becomes a row; every later record
+    ''' becomes one row, its "§"-separated fields trimmed into columns by position, a column added
+    ''' for each field beyond those the table has.
     ''' </summary>
     Public Sub GetTable(ByVal DataArray() As String)
         DT = New DataTable()
@@ -35,6 +36,9 @@ Public Class fmMain
                 TmpColumn.ColumnName = "Title"
                 DT.Columns.Add(TmpColumn)
             Else
+                Do While DT.Columns.Count < TmpArray.Length
+                    DT.Columns.Add()
+                Loop
                 TmpRow = DT.NewRow()
                 For k = 0 To TmpArray.Length - 1
                     TmpRow(k) = TmpArray(k).Trim()
@@ -80,9 +84,10 @@ Public Class fmMain
         WaitForm.Show()
         WaitForm.Refresh()
         Try
-            ' Doubling single quotes keeps the keyword inside the filter's string literal; an
-            ' error here is ignored and the list is rebuilt from the view as it stands.
-            DV.RowFilter = "Title like'%" + Txt_Info.Text.Trim().Replace("'", "''") + "%'"
+            ' Doubling single quotes keeps the keyword inside the filter's string literal, and
+            ' bracketing *, %, [ and ] makes them letters rather than wildcards; an error here is
+            ' ignored and the list is rebuilt from the view as it stands.
+            DV.RowFilter = "Title like'%" + System.Text.RegularExpressions.Regex.Replace(Txt_Info.Text.Trim().Replace("'", "''"), "[*%\[\]]", "[$0]") + "%'"
         Catch ex As Exception
 
         End Try

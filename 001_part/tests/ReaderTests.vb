@@ -77,12 +77,16 @@ Public Class ReaderTests
     End Sub
 
     <Fact>
-    Public Sub GetTable_HeaderOnlyNamesTheColumn_AndEveryTipIsTrimmed()
+    Public Sub GetTable_HeaderOnlyNamesTheColumn_EveryTipIsTrimmed_FieldsFillColumnsByPosition()
         Dim main As fmMain = OpenMain()
         Assert.Equal("Title", DV.Table.Columns.Cast(Of DataColumn)().Single().ColumnName)
         Assert.Equal(Records.Length - 1, DV.Count)
         Assert.Equal(Records(1).Trim(), DV(0)(0))
         Assert.NotEqual(Records(1), DV(0)(0))
+        ' A tip of more fields than the table has columns gets the columns it needs.
+        main.GetTable({"Title", "炒青菜§ 大火快炒 "})
+        Dim table As DataTable = GetType(fmMain).GetField("DT", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main)
+        Assert.Equal({"炒青菜", "大火快炒"}, table.Rows(0).ItemArray.Cast(Of String)())
         main.Dispose()
     End Sub
 

@@ -109,4 +109,34 @@ public class AdControlTests
             }
         }
     }
+
+    [Fact]
+    public void DisposedDuringARequest_EndsQuietly_AndHearsTheManagerNoMore()
+    {
+        AdManager.SetAppInfo("YOUR_APP_ID", "secret", false, 100);
+        string server = AdManager.ServerUrl;
+        bool heard = false;
+        using (Ui.Serve(1000, "Network=slow"))
+        {
+            AdManager.ServerUrl = Ui.ServedUrl;
+            try
+            {
+                using (Form form = new Form())
+                {
+                    AdControl control = Ui.Host(form);
+                    control.ConnectFailed += delegate { heard = true; };
+                    // The form closes while the first pass waits on the slow answer.
+                    Ui.PumpUntil(() => false, 500);
+                }
+                Ui.PumpUntil(() => false, 1500);
+                AdManager.ServerUrl = "http://127.0.0.1:1";
+                Assert.False(new AdContent().RegisterImpression());
+                Assert.False(heard);
+            }
+            finally
+            {
+                AdManager.ServerUrl = server;
+            }
+        }
+    }
 }

@@ -84,4 +84,28 @@ public class AdManagerTests
         ad.Caption = "caption";
         Assert.Null(ad.LoadPrimaryImage());
     }
+
+    [Fact]
+    public void Images_AReplyWithoutALengthGivesNone_AndFreesItsConnection()
+    {
+        using (Ui.Serve(0, "no length"))
+        {
+            int none = 0;
+            // Two connections at most are open to a server: a third load waits on any left open.
+            Thread loads = new Thread(delegate()
+            {
+                for (int n = 0; n < 3; n++)
+                {
+                    AdContent ad = new AdContent();
+                    ad.ImageUrl = ad.FallbackImageUrl = Ui.ServedUrl + "/banner.png";
+                    if (ad.LoadPrimaryImage() == null && ad.LoadFallbackImage() == null)
+                        none++;
+                }
+            });
+            loads.IsBackground = true;
+            loads.Start();
+            Assert.True(loads.Join(10000));
+            Assert.Equal(3, none);
+        }
+    }
 }

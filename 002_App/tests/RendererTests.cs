@@ -74,22 +74,29 @@ public class RendererTests
     }
 
     [Fact]
-    public void Loading_AnimatesTheBusyMarkUntilTheClickCompletes_ThenPlaysTheTransition()
+    public void Loading_TakesOverATransition_AnimatesUntilTheClickCompletes_AndOutlivesItsHost()
     {
         AdContent ad = new AdContent();
         ad.Caption = "短";
+        AdOverlayRenderer renderer;
         using (Form form = new Form())
         {
-            AdOverlayRenderer renderer = Renderer(form);
+            renderer = Renderer(form);
             renderer.adContent = ad;
-            renderer.currentState = RenderState.Loading;
+            renderer.currentState = RenderState.Start;
             Assert.True(Ui.PumpUntil(() => renderer.displayImage != null));
+            Image transition = renderer.displayImage;
+            renderer.currentState = RenderState.Loading;
+            Assert.True(Ui.PumpUntil(() => renderer.displayImage != transition));
             Ui.PumpUntil(() => false, 500);
             Assert.Equal(RenderState.Loading, renderer.currentState);
             renderer.currentState = RenderState.Start;
             Assert.True(Ui.PumpUntil(() => renderer.currentState == RenderState.Complete));
-            renderer.isRunning = false;
+            renderer.currentState = RenderState.Loading;
         }
+        // The host closes while the busy mark is drawn: those frames are dropped.
+        Ui.PumpUntil(() => false, 500);
+        renderer.isRunning = false;
 
         // Each frame of the busy mark differs from the one before; the text starts right of its square.
         Bitmap[] frames = new Bitmap[2];

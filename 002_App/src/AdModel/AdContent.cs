@@ -179,8 +179,9 @@ namespace AdModel
                     imageUrl) as System.Net.HttpWebRequest;
                 if (request != null)
                 {
-                    System.Net.HttpWebResponse response =
-                        request.GetResponse() as System.Net.HttpWebResponse;
+                    // The response is closed whatever it holds, so its connection is freed.
+                    using (System.Net.HttpWebResponse response =
+                        request.GetResponse() as System.Net.HttpWebResponse)
                     if (response != null)
                     {
                         if (response.StatusCode == System.Net.HttpStatusCode.OK)
@@ -251,8 +252,9 @@ namespace AdModel
                     .Create(uri) as System.Net.HttpWebRequest;
                 if (request != null)
                 {
-                    System.Net.HttpWebResponse response =
-                        request.GetResponse() as System.Net.HttpWebResponse;
+                    // The response is closed whatever it holds, so its connection is freed.
+                    using (System.Net.HttpWebResponse response =
+                        request.GetResponse() as System.Net.HttpWebResponse)
                     if (response != null)
                     {
                         if (response.StatusCode == System.Net.HttpStatusCode.OK)

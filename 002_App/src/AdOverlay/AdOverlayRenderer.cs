@@ -262,7 +262,8 @@ namespace AdOverlay
 		}
 		/// <summary>
 		/// A host that closes takes its control's window with it, and the Invoke of a frame under
-		/// way then throws: that frame is dropped, and the loop goes on until it is stopped.
+		/// way then throws, under Mono wrapped when the call failed on the control's thread: that
+		/// frame is dropped, and the loop goes on until it is stopped.
 		/// </summary>
 		private void RunService()
 		{
@@ -272,7 +273,7 @@ namespace AdOverlay
 				{
 					RunLoop();
 				}
-				catch(InvalidOperationException)
+				catch(Exception e) when (e is InvalidOperationException || e.InnerException is InvalidOperationException)
 				{
 					Thread.Sleep(FrameDelay);
 				}
@@ -301,6 +302,11 @@ namespace AdOverlay
 							break;
 						case RenderState.Loading:
 							PlayLoading();
+							break;
+						case RenderState.Scrolling:
+							// A long caption scrolls again from here after each switch effect, so
+							// the stack does not grow from one pass to the next.
+							ScrollCaption(captionSize.Width);
 							break;
 					}
 				}
@@ -373,6 +379,9 @@ namespace AdOverlay
 				{
 				}
 			}
+			// A click during the transition sets Loading, which plays next instead of being overwritten.
+			if(currentState == RenderState.Loading)
+				return;
 			//不需要滚动其他进行图片盖像
 			if(isOK)
 			{
@@ -423,6 +432,8 @@ namespace AdOverlay
 		/// <param name="force">显示终止</param>
 		private void DrawStatic(bool force)
 		{
+			// The ad is read once, so a new one set from the other thread meanwhile is drawn next time.
+			AdContent adContent = this.adContent;
 			if(adContent == null)
 				return;
 			// Skips redrawing when the headline has not changed, unless forced.
@@ -559,8 +570,8 @@ namespace AdOverlay
 				// ends here, as it does once the renderer is stopped.
 				if(currentState == RenderState.Start  || currentState == RenderState.Loading || !isRunning)//被中断则退出
 					return;
-				// After a full scroll, the switch effect plays and then scrolling resumes. The two
-				// methods keep calling each other until interrupted.
+				// After a full scroll, the switch effect plays, and then the loop scrolls again until
+				// interrupted.
 				currentState = RenderState.Switching;
 				SwitchEffect(textWidth);
 			}
@@ -613,11 +624,10 @@ namespace AdOverlay
 				catch
 				{
 				}
-				// Only an uninterrupted switch continues into another scroll.
+				// Only an uninterrupted switch continues into another scroll, which the loop plays.
 				if(!(currentState == RenderState.Start  || currentState == RenderState.Loading)) //如果没有中断则继续
 				{
 					currentState = RenderState.Scrolling;
-					ScrollCaption(textWidth);
 				}
 			}
 			catch

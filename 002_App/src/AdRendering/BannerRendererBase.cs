@@ -67,10 +67,10 @@ namespace AdRendering
                         // width plus room for both margins.
                         textX += bounds.Height;
                     }
-                    // Measured with the small font even though the caption is drawn with the title
-                    // font, so the space test below uses the small font's height.
+                    // Measured with the title font it is drawn with, so the space test below uses
+                    // the caption's own height.
                     System.Drawing.SizeF captionSize = graphics.MeasureString(
-                        ad.Caption, smallFont);
+                        ad.Caption, titleFont);
                     graphics.DrawString(ad.Caption, titleFont, brush, textX, y);
                     System.Drawing.SizeF tagSize = graphics.MeasureString(
                         GarlaVik.WM.Net.AdManager.EQAVqtDEd, smallFont);
@@ -111,7 +111,7 @@ namespace AdRendering
                     textX += bounds.Height;
                     textX += margin;
                 }
-                System.Drawing.SizeF captionSize = graphics.MeasureString(ad.Caption, smallFont);
+                System.Drawing.SizeF captionSize = graphics.MeasureString(ad.Caption, titleFont);
                 graphics.DrawString(ad.Caption, titleFont, brush, textX, y);
                 System.Drawing.SizeF tagSize = graphics.MeasureString(
                     GarlaVik.WM.Net.AdManager.EQAVqtDEd, smallFont);

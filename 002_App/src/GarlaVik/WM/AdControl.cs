@@ -67,6 +67,7 @@ namespace GarlaVik.WM
         /// <summary>
         /// Clearing both running flags ends the ad loop and the renderer after their current sleep
         /// or pass. The thread is a background thread, so it does not keep the process alive.
+        /// The handlers on AdManager's static events go, so the manager no longer holds the control.
         /// </summary>
         protected override void Dispose(bool disposing)
         {
@@ -74,6 +75,12 @@ namespace GarlaVik.WM
             {
                 components.Dispose();
             }
+            AdManager.ClickCompleted -= new EventHandler(OnAdClickCompleted);
+            AdManager.ConnectFailed -= new EventHandler<ConnectFailEventArgs>(OnConnectFailed);
+            AdManager.GetAdFailed -= new EventHandler<GetAdFailEventArgs>(OnGetAdFailed);
+            AdManager.ShowedLogFailed -= new EventHandler<ShowedLogFailEventArgs>(OnShowedLogFailed);
+            AdManager.ClickedLogFailed -= new EventHandler<ClickedLogFailEventArgs>(OnClickedLogFailed);
+            largeFont.Dispose();
             running = false;
             renderer.isRunning = false;
             base.Dispose(disposing);
@@ -96,7 +103,8 @@ namespace GarlaVik.WM
             {
                 renderer = new AdOverlayRenderer(this);
             }
-            // These are static events, so each control instance adds its own handlers.
+            // These are static events, so each control instance adds its own handlers, and Dispose
+            // removes them.
             AdManager.ClickCompleted += new EventHandler(OnAdClickCompleted);
             AdManager.ConnectFailed += new EventHandler<ConnectFailEventArgs>(OnConnectFailed);
             AdManager.GetAdFailed += new EventHandler<GetAdFailEventArgs>(OnGetAdFailed);
@@ -157,7 +165,8 @@ namespace GarlaVik.WM
 
         /// <summary>
         /// A host that closes takes the control's window with it, and the Invoke of a pass under
-        /// way then throws: that pass ends there, and the loop goes on until Dispose stops it.
+        /// way then throws, under Mono wrapped when the call failed on the control's thread: that
+        /// pass ends there, and the loop goes on until Dispose stops it.
         /// </summary>
         private void RunAdService()
         {
@@ -167,7 +176,7 @@ namespace GarlaVik.WM
                 {
                     RunAdLoop();
                 }
-                catch (InvalidOperationException)
+                catch (Exception e) when (e is InvalidOperationException || e.InnerException is InvalidOperationException)
                 {
                     Thread.Sleep(AdManager.GetRefreshInterval());
                 }
