@@ -573,7 +573,7 @@ namespace AdOverlay
 				// After a full scroll, the switch effect plays, and then the loop scrolls again until
 				// interrupted.
 				currentState = RenderState.Switching;
-				SwitchEffect(textWidth);
+				SwitchEffect();
 			}
 			catch
 			{
@@ -585,7 +585,7 @@ namespace AdOverlay
 		/// <summary>
 		/// 一边替换一边移动
 		/// </summary>
-		private void SwitchEffect(float textWidth)
+		private void SwitchEffect()
 		{
 			try
 			{
