@@ -21,16 +21,16 @@ namespace GradientDrawing
             vertices[1] = new NativeMethods.NativeGdi.GradientVertex(
                 bounds.Right, bounds.Bottom, endColor);
 
-            NativeMethods.NativeGdi.GradientTriangle[]
-                triangles = new NativeMethods.NativeGdi.GradientTriangle[1];
+            NativeMethods.NativeGdi.GradientRect[]
+                rects = new NativeMethods.NativeGdi.GradientRect[1];
             // One rectangle spanning vertex 0 to vertex 1.
-            triangles[0] = new NativeMethods.NativeGdi.GradientTriangle(0, 1);
+            rects[0] = new NativeMethods.NativeGdi.GradientRect(0, 1);
 
             // While the HDC is held, the Graphics object must not be used for drawing; it is
             // released only after the native call.
             IntPtr hdc = graphics.GetHdc();
-            bool result = NativeMethods.NativeGdi.OesCoW1uJ(hdc,
-                vertices, (uint)vertices.Length, triangles, (uint)triangles.Length, (uint)mode);
+            bool result = NativeMethods.NativeGdi.GradientFill(hdc,
+                vertices, (uint)vertices.Length, rects, (uint)rects.Length, (uint)mode);
             // The assertion only has effect in debug builds; in release a failed fill just returns
             // false.
             System.Diagnostics.Debug.Assert(result,

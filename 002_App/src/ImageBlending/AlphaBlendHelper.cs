@@ -19,8 +19,8 @@ namespace ImageBlending
             Graphics gmap = Graphics.FromImage(bitmap);
             try
             {
-                IntPtr hChildDC = g.GetHdc();
-                IntPtr hParentDC = gmap.GetHdc();
+                IntPtr hDestDC = g.GetHdc();
+                IntPtr hSourceDC = gmap.GetHdc();
                 AlphaBlenderCoverParam pfunc;
                 pfunc = new AlphaBlenderCoverParam();
                 // BlendOp 0 blends source over destination. AlphaFormat 0 uses only the constant
@@ -30,13 +30,13 @@ namespace ImageBlending
                 pfunc.SourceConstantAlpha = a;
                 pfunc.AlphaFormat = 0;
 
-                NativeGdi.AlphaBlend(hChildDC, x, y, width, height,
-                                            hParentDC, 0, 0, bitmap.Width, bitmap.Height, pfunc);
+                NativeGdi.AlphaBlend(hDestDC, x, y, width, height,
+                                            hSourceDC, 0, 0, bitmap.Width, bitmap.Height, pfunc);
 
                 // Both device contexts must be released before the Graphics objects are used or
                 // disposed.
-                g.ReleaseHdc(hChildDC);
-                gmap.ReleaseHdc(hParentDC);
+                g.ReleaseHdc(hDestDC);
+                gmap.ReleaseHdc(hSourceDC);
             }
             catch { }
             finally

@@ -21,13 +21,13 @@ namespace NativeMethods
         /// native blend function.
         /// </summary>
         [DllImport("coredll.dll")]
-        public static extern bool AlphaBlend(IntPtr hdcDest, int xoriginDest, int yoriginDest, int wDest, int hDest, IntPtr hdcSrc, int xoriginSrc, int yoriginSrc, int wSrc, int hSrc, AlphaBlenderCoverParam AlphaBlend);
+        public static extern bool AlphaBlend(IntPtr hdcDest, int xoriginDest, int yoriginDest, int wDest, int hDest, IntPtr hdcSrc, int xoriginSrc, int yoriginSrc, int wSrc, int hSrc, AlphaBlenderCoverParam blendFunction);
 
         /// <summary>
-        /// GradientFill: fills each rectangle between its two vertices' colours.
+        /// Fills each rectangle between its two vertices' colours.
         /// </summary>
-        [DllImport("coredll.dll", EntryPoint = "GradientFill")]
-        public static extern bool OesCoW1uJ(IntPtr hdc, GradientVertex[] vertices, uint vertexCount, GradientTriangle[] rects, uint rectCount, uint mode);
+        [DllImport("coredll.dll")]
+        public static extern bool GradientFill(IntPtr hdc, GradientVertex[] vertices, uint vertexCount, GradientRect[] rects, uint rectCount, uint mode);
 
         /// <summary>
         /// Laid out as the native TRIVERTEX: each colour channel is 16 bits, a byte shifted up by 8.
@@ -57,12 +57,12 @@ namespace NativeMethods
         /// Laid out as the native GRADIENT_RECT: the indexes of its upper left and lower right vertices.
         /// </summary>
         [StructLayout(LayoutKind.Sequential)]
-        public struct GradientTriangle
+        public struct GradientRect
         {
             public uint UpperLeft;
             public uint LowerRight;
 
-            public GradientTriangle(uint upperLeft, uint lowerRight)
+            public GradientRect(uint upperLeft, uint lowerRight)
             {
                 UpperLeft = upperLeft;
                 LowerRight = lowerRight;
