@@ -142,11 +142,11 @@ public class RendererTests
     [InlineData(typeof(BottomSliceStyle.BottomSliceRenderer), 0, 0, 0, 39)]
     [InlineData(typeof(LeftSliceStyle.LeftSliceRenderer), 0, 0, 99, 0)]
     [InlineData(typeof(RightSliceStyle.RightSliceRenderer), 99, 0, 0, 0)]
-    [InlineData(typeof(c.ZSVjUrrKeCckPIdghT), 0, 39, 0, 0)]
-    [InlineData(typeof(YgM9IkNaZev4phjYcU.i), 0, 0, 0, 39)]
-    [InlineData(typeof(ktyhsGtx12CNJOVtVm.WplNnyVQguJ1TFImd5), 0, 39, 0, 0)]
-    [InlineData(typeof(tV3EPMCL55a5PLsqCsS.MrHIZfxnvBRM7HY0cn), 0, 0, 99, 0)]
-    [InlineData(typeof(qjYlEvhd41wNLDgmaR.ciAGvJCgR1vXmE704nE), 99, 0, 0, 0)]
+    [InlineData(typeof(SlideFromBelowStyle.SlideFromBelowRenderer), 0, 39, 0, 0)]
+    [InlineData(typeof(RevealFromTopStyle.RevealFromTopRenderer), 0, 0, 0, 39)]
+    [InlineData(typeof(RevealFromBottomStyle.RevealFromBottomRenderer), 0, 39, 0, 0)]
+    [InlineData(typeof(SlideFromLeftStyle.SlideFromLeftRenderer), 0, 0, 99, 0)]
+    [InlineData(typeof(SlideFromRightStyle.SlideFromRightRenderer), 99, 0, 0, 0)]
     public void Transition_StepRules(Type type, int nearX, int nearY, int farX, int farY)
     {
         IAdEffect effect = (IAdEffect)Activator.CreateInstance(type);
@@ -169,7 +169,7 @@ public class RendererTests
     [Fact]
     public void BaseBanner_StandsWholeAtEveryStepInRange()
     {
-        IAdEffect effect = new i1x7JTCRfG7nssPsKDY.oeKuCiCcTXIW72kldSH();
+        IAdEffect effect = new BaseBannerStyle.BaseBannerRenderer();
         bool drawn;
         Assert.Equal(0, Drawn(effect, -1, Point.Empty, out drawn));
         Assert.Equal(0, Drawn(effect, 10, Point.Empty, out drawn));

@@ -5,17 +5,17 @@ using System.Drawing;
 using System.Threading;
 using GarlaVik.WM.Net;
 using BottomSliceStyle;
-using i1x7JTCRfG7nssPsKDY;
+using BaseBannerStyle;
 using Effects;
 using App.Rendering;
 using LeftSliceStyle;
 using RightSliceStyle;
-using c;
-using YgM9IkNaZev4phjYcU;
-using ktyhsGtx12CNJOVtVm;
+using SlideFromBelowStyle;
+using RevealFromTopStyle;
+using RevealFromBottomStyle;
 using GradientDrawing;
-using tV3EPMCL55a5PLsqCsS;
-using qjYlEvhd41wNLDgmaR;
+using SlideFromLeftStyle;
+using SlideFromRightStyle;
 using DCsotZbimphxBwQO44;
 using ControlCache;
 using AdModel;
@@ -193,7 +193,7 @@ namespace AdOverlay
 		ControlSnapshot controlSnapshot=null;
 		Random random = new Random();
 		TextLayout textLayout = new TextLayout();
-		oeKuCiCcTXIW72kldSH switchEffect = new oeKuCiCcTXIW72kldSH();
+		BaseBannerRenderer switchEffect = new BaseBannerRenderer();
 		/// <summary>
 		/// Initializes a new instance of the <see cref="AdOverlayRenderer"/> class.
 		/// </summary>
@@ -207,26 +207,16 @@ namespace AdOverlay
 			textBrush = new System.Drawing.SolidBrush(control.ForeColor);
 			smallFont = new System.Drawing.Font(control.Font.Name, 9, System.Drawing.FontStyle.Regular);
 			controlSnapshot = new ControlSnapshot(control);
-			IAdEffect baseBanner = new oeKuCiCcTXIW72kldSH();
-			effects.Add(baseBanner);
-			IAdEffect bottomSlice = new BottomSliceRenderer();
-			effects.Add(bottomSlice);
-			IAdEffect alphaFade = new AlphaFadeEffect();
-			effects.Add(alphaFade);
-			IAdEffect rightSlice = new RightSliceRenderer();
-			effects.Add(rightSlice);
-			IAdEffect leftSlice = new LeftSliceRenderer();
-			effects.Add(leftSlice);
-			IAdEffect effect6 = new ZSVjUrrKeCckPIdghT();
-			effects.Add(effect6);
-			IAdEffect effect7 = new i();
-			effects.Add(effect7);
-			IAdEffect effect8 = new WplNnyVQguJ1TFImd5();
-			effects.Add(effect8);
-			IAdEffect effect9 = new MrHIZfxnvBRM7HY0cn();
-			effects.Add(effect9);
-			IAdEffect effect10 = new ciAGvJCgR1vXmE704nE();
-			effects.Add(effect10);
+			effects.Add(new BaseBannerRenderer());
+			effects.Add(new BottomSliceRenderer());
+			effects.Add(new AlphaFadeEffect());
+			effects.Add(new RightSliceRenderer());
+			effects.Add(new LeftSliceRenderer());
+			effects.Add(new SlideFromBelowRenderer());
+			effects.Add(new RevealFromTopRenderer());
+			effects.Add(new RevealFromBottomRenderer());
+			effects.Add(new SlideFromLeftRenderer());
+			effects.Add(new SlideFromRightRenderer());
 			// A background thread does not keep the process alive after the forms close.
 			StartThread();
 

@@ -1,11 +1,11 @@
 using System.Drawing;
 
-namespace i1x7JTCRfG7nssPsKDY
+namespace BaseBannerStyle
 {
     /// <summary>
     /// The base banner: the whole banner simply stands at every step.
     /// </summary>
-    internal class oeKuCiCcTXIW72kldSH : AdRendering.BannerRendererBase
+    internal class BaseBannerRenderer : AdRendering.BannerRendererBase
     {
         public override void Render(int step, int stepCount,
             System.Drawing.Image image, System.Drawing.Graphics graphics)

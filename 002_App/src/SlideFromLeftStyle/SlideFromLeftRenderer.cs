@@ -1,11 +1,11 @@
 using System.Drawing;
 
-namespace tV3EPMCL55a5PLsqCsS
+namespace SlideFromLeftStyle
 {
     /// <summary>
     /// The banner slides in from the left.
     /// </summary>
-    internal class MrHIZfxnvBRM7HY0cn : AdRendering.BannerRendererBase
+    internal class SlideFromLeftRenderer : AdRendering.BannerRendererBase
     {
         public override void Render(int step, int stepCount,
             System.Drawing.Image image, System.Drawing.Graphics graphics)

@@ -1,11 +1,11 @@
 using System.Drawing;
 
-namespace YgM9IkNaZev4phjYcU
+namespace RevealFromTopStyle
 {
     /// <summary>
     /// The banner is revealed from the top down.
     /// </summary>
-    internal class i : AdRendering.BannerRendererBase
+    internal class RevealFromTopRenderer : AdRendering.BannerRendererBase
     {
         public override void Render(int step, int stepCount,
             System.Drawing.Image image, System.Drawing.Graphics graphics)

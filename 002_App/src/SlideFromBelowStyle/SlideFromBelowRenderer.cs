@@ -1,11 +1,11 @@
 using System.Drawing;
 
-namespace ktyhsGtx12CNJOVtVm
+namespace SlideFromBelowStyle
 {
     /// <summary>
-    /// The banner is revealed from the bottom up.
+    /// The banner slides in from below, the mirror of BottomSliceRenderer.
     /// </summary>
-    internal class WplNnyVQguJ1TFImd5 : AdRendering.BannerRendererBase
+    internal class SlideFromBelowRenderer : AdRendering.BannerRendererBase
     {
         public override void Render(int step, int stepCount,
             System.Drawing.Image image, System.Drawing.Graphics graphics)
@@ -19,12 +19,11 @@ namespace ktyhsGtx12CNJOVtVm
             int height = image.Height;
             int sliceHeight = height / stepCount;
 
-            // The revealed strip grows upward from the bottom edge, one slice per step.
-            int x = 0;
-            int y = height - (step + 1) * sliceHeight;
+            // The whole image is drawn shifted down; height 100 with 10 steps puts step 0 at y =
+            // 100 and step 9 at y = 10.
+            int y = (stepCount - step) * sliceHeight;
 
-            graphics.DrawImage(image, x, y, new System.Drawing.Rectangle(x, y,
-                image.Width, image.Height - y), System.Drawing.GraphicsUnit.Pixel);
+            graphics.DrawImage(image, 0, y);
         }
     }
 }

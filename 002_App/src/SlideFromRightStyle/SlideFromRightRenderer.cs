@@ -1,11 +1,11 @@
 using System.Drawing;
 
-namespace qjYlEvhd41wNLDgmaR
+namespace SlideFromRightStyle
 {
     /// <summary>
     /// The banner slides in from the right.
     /// </summary>
-    internal class ciAGvJCgR1vXmE704nE : AdRendering.BannerRendererBase
+    internal class SlideFromRightRenderer : AdRendering.BannerRendererBase
     {
         public override void Render(int step, int stepCount,
             System.Drawing.Image image, System.Drawing.Graphics graphics)
