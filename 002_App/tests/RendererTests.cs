@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using AdModel;
 using AdOverlay;
 using App.Rendering;
-using DCsotZbimphxBwQO44;
 using Xunit;
 
 public class RendererTests
@@ -105,7 +104,7 @@ public class RendererTests
             frames[step] = Solid(240, 48, Color.Gray);
             using (Graphics g = Graphics.FromImage(frames[step]))
             {
-                Assert.Equal(3 + 48, new TextLayout().OesCoW1uJ(g, step, 3, 48));
+                Assert.Equal(3 + 48, new TextLayout().DrawBusyMark(g, step, 3, 48));
             }
         }
         bool differs = false;

@@ -16,7 +16,6 @@ using RevealFromBottomStyle;
 using GradientDrawing;
 using SlideFromLeftStyle;
 using SlideFromRightStyle;
-using DCsotZbimphxBwQO44;
 using ControlCache;
 using AdModel;
 using bMLgr8Cr0VrpcvuO0FC;
@@ -401,7 +400,7 @@ namespace AdOverlay
 				using(System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(BackBuffer()))
 				{
 					FillBackground(g);
-					int x = textLayout.OesCoW1uJ(g ,step, Padding , height);
+					int x = textLayout.DrawBusyMark(g ,step, Padding , height);
 					g.DrawString(StringResources.GetString(5060)+adContent.Caption,TextFont(),TextBrush(),x,y);
 					step++;
 				}

@@ -1,6 +1,6 @@
 using System.Drawing;
 
-namespace DCsotZbimphxBwQO44
+namespace AdOverlay
 {
     /// <summary>
     /// Lays out the loading line: a busy mark in the icon's square, the text beside it.
@@ -11,7 +11,7 @@ namespace DCsotZbimphxBwQO44
         /// Draws frame step of the busy mark in the square inset by padding, side height - 2 *
         /// padding, and returns the x where the text starts, padding + height.
         /// </summary>
-        public int OesCoW1uJ(Graphics g, int step, int padding, int height)
+        public int DrawBusyMark(Graphics g, int step, int padding, int height)
         {
             int size = height - padding * 2;
             Rectangle square = new Rectangle(padding, padding, size, size);
