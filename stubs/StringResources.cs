@@ -1,7 +1,7 @@
 // Stand-in for the library's hidden string table: the numbered strings are not had here, so every
 // number answers an empty string. An empty font name falls back to the default font and an empty
 // string measures 0 high, so the callers run.
-namespace bMLgr8Cr0VrpcvuO0FC
+namespace GarlaVik.WM
 {
     internal static class StringResources
     {

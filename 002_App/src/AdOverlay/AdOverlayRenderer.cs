@@ -18,7 +18,7 @@ using SlideFromLeftStyle;
 using SlideFromRightStyle;
 using ControlCache;
 using AdModel;
-using bMLgr8Cr0VrpcvuO0FC;
+using GarlaVik.WM;
 
 namespace AdOverlay
 {

@@ -34,7 +34,7 @@ namespace GradientDrawing
             // The assertion only has effect in debug builds; in release a failed fill just returns
             // false.
             System.Diagnostics.Debug.Assert(result,
-                string.Format(bMLgr8Cr0VrpcvuO0FC.StringResources.GetString(170),
+                string.Format(GarlaVik.WM.StringResources.GetString(170),
                 Marshal.GetLastWin32Error()));
             graphics.ReleaseHdc(hdc);
 

@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using AdModel;
 using AdOverlay;
 using GarlaVik.WM.Net;
-using bMLgr8Cr0VrpcvuO0FC;
 
 namespace GarlaVik.WM
 {
