@@ -94,7 +94,7 @@ public class AdControlTests
             AdContent ad = new AdContent();
             ad.SlotId = "none";
             Assert.False(ad.RegisterImpression());
-            Assert.False(ad.ReportImpression());
+            Assert.False(ad.ReportClick());
             Assert.Equal("unknown app id", messages["Showed"]);
             Assert.Equal("unknown app id", messages["Clicked"]);
 

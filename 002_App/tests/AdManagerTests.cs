@@ -15,8 +15,8 @@ public class AdManagerTests
         Assert.NotNull(ad);
         Assert.NotEqual(string.Empty, ad.SlotId);
         Assert.StartsWith(AdManager.ServerUrl, ad.LinkUrl);
-        Assert.NotEqual(string.Empty, AdManager.EQAVqtDEd);
-        Assert.True(AdManager.JWifHNHNs(ad));
+        Assert.NotEqual(string.Empty, AdManager.NetworkName);
+        Assert.True(AdManager.ReportImpression(ad));
         Assert.True(ad.RegisterImpression());
     }
 
@@ -31,7 +31,7 @@ public class AdManagerTests
         AdManager.ClickCompleted += handler;
         try
         {
-            Assert.True(ad.ReportImpression());
+            Assert.True(ad.ReportClick());
             Assert.True(completed.WaitOne(10000));
         }
         finally
@@ -60,7 +60,7 @@ public class AdManagerTests
             Assert.False(ad.RegisterImpression());
             Assert.False(string.IsNullOrEmpty(message));
             message = null;
-            Assert.False(ad.ReportImpression());
+            Assert.False(ad.ReportClick());
             Assert.False(string.IsNullOrEmpty(message));
         }
         finally

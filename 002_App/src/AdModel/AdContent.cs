@@ -293,7 +293,7 @@ namespace AdModel
             {
                 // Only a true result from the ad manager marks the impression as registered; false
                 // or an exception leaves it unregistered so it can be retried.
-                if (GarlaVik.WM.Net.AdManager.JWifHNHNs(this))
+                if (GarlaVik.WM.Net.AdManager.ReportImpression(this))
                 {
                     impressionRegistered = true;
                     return true;
@@ -310,11 +310,11 @@ namespace AdModel
         /// Unlike registration, reporting is not remembered, so each call contacts the ad manager
         /// again.
         /// </summary>
-        public bool ReportImpression()
+        public bool ReportClick()
         {
             try
             {
-                return GarlaVik.WM.Net.AdManager.I1Eoa1a5x(this);
+                return GarlaVik.WM.Net.AdManager.ReportClick(this);
             }
             catch
             {

@@ -453,7 +453,7 @@ namespace AdOverlay
 						System.Drawing.SizeF s = g.MeasureString(adContent.Caption,TextFont());
 						g.DrawString( adContent.Caption ,TextFont(),TextBrush(),x,Padding);
 						int y=0;
-						System.Drawing.SizeF s2 = g.MeasureString(AdManager.EQAVqtDEd,smallFont);
+						System.Drawing.SizeF s2 = g.MeasureString(AdManager.NetworkName,smallFont);
 						#region 如果区域足够则显示公司名
 						// The small-font line is drawn only when it fits below the caption with
 						// Padding three times over. For example, 40 - 16 - 9 = 15 > 12 places it
@@ -462,7 +462,7 @@ namespace AdOverlay
 						{
 							y = height-Padding;
 							y -= Convert.ToInt32(s2.Height);
-							g.DrawString(AdManager.EQAVqtDEd,smallFont,TextBrush(),width-Padding-s2.Width,y);
+							g.DrawString(AdManager.NetworkName,smallFont,TextBrush(),width-Padding-s2.Width,y);
 						}	
 						#endregion					
 					}
@@ -478,14 +478,14 @@ namespace AdOverlay
 					}
 					System.Drawing.SizeF s = g.MeasureString(adContent.Caption,TextFont());
 					g.DrawString( adContent.Caption ,TextFont(),TextBrush(),x,Padding);
-					System.Drawing.SizeF s2 = g.MeasureString( AdManager.EQAVqtDEd ,smallFont);
+					System.Drawing.SizeF s2 = g.MeasureString( AdManager.NetworkName ,smallFont);
 					int y=0;
 					#region 如果区域足够则显示公司名
 					if(height - Convert.ToInt32(s.Height) - Padding*3 >s2.Height)
 					{
 						y = height-Padding;
 						y -= Convert.ToInt32(s2.Height);
-						g.DrawString( AdManager.EQAVqtDEd ,smallFont , TextBrush(),width-Padding-s2.Width,y);
+						g.DrawString( AdManager.NetworkName ,smallFont , TextBrush(),width-Padding-s2.Width,y);
 					}	
 					#endregion
 				}
@@ -537,13 +537,13 @@ namespace AdOverlay
 							x+=5;
 							System.Drawing.SizeF s = g2.MeasureString(adContent.Caption,TextFont());
 							int y=0;
-							System.Drawing.SizeF s2 = g2.MeasureString(AdManager.EQAVqtDEd,smallFont);
+							System.Drawing.SizeF s2 = g2.MeasureString(AdManager.NetworkName,smallFont);
 							#region 如果区域足够则显示公司名
 							if(width - Convert.ToInt32(s.Height) - Padding*3 >s2.Height)
 							{
 								y = controlHeight-Padding;
 								y -= Convert.ToInt32(s2.Height);
-								g2.DrawString( AdManager.EQAVqtDEd ,smallFont , TextBrush(),controlWidth-Padding-s2.Width,y);
+								g2.DrawString( AdManager.NetworkName ,smallFont , TextBrush(),controlWidth-Padding-s2.Width,y);
 							}	
 							#endregion
 						}

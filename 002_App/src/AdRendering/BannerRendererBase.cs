@@ -73,7 +73,7 @@ namespace AdRendering
                         ad.Caption, titleFont);
                     graphics.DrawString(ad.Caption, titleFont, brush, textX, y);
                     System.Drawing.SizeF tagSize = graphics.MeasureString(
-                        GarlaVik.WM.Net.AdManager.EQAVqtDEd, smallFont);
+                        GarlaVik.WM.Net.AdManager.NetworkName, smallFont);
                     // The tag line is drawn only when the height left after the caption and three
                     // margins exceeds its own height; otherwise it is skipped rather than
                     // overlapping.
@@ -85,7 +85,7 @@ namespace AdRendering
                         y = bounds.Height - margin;
                         y -= System.Convert.ToInt32(tagSize.Height);
                         // Right-aligned against the banner width minus one margin.
-                        graphics.DrawString(GarlaVik.WM.Net.AdManager.EQAVqtDEd, smallFont, brush,
+                        graphics.DrawString(GarlaVik.WM.Net.AdManager.NetworkName, smallFont, brush,
                             bounds.Width - margin - tagSize.Width, y);
                     }
                 }
@@ -114,7 +114,7 @@ namespace AdRendering
                 System.Drawing.SizeF captionSize = graphics.MeasureString(ad.Caption, titleFont);
                 graphics.DrawString(ad.Caption, titleFont, brush, textX, y);
                 System.Drawing.SizeF tagSize = graphics.MeasureString(
-                    GarlaVik.WM.Net.AdManager.EQAVqtDEd, smallFont);
+                    GarlaVik.WM.Net.AdManager.NetworkName, smallFont);
                 // Same space test as the other branch: the tag is skipped when it would not fit
                 // below the caption.
                 if ((bounds.Height - System.Convert.ToInt32(captionSize.Height) - margin * 3)
@@ -122,7 +122,7 @@ namespace AdRendering
                 {
                     y = bounds.Height - margin;
                     y -= System.Convert.ToInt32(tagSize.Height);
-                    graphics.DrawString(GarlaVik.WM.Net.AdManager.EQAVqtDEd, smallFont,
+                    graphics.DrawString(GarlaVik.WM.Net.AdManager.NetworkName, smallFont,
                         brush, bounds.Width - margin - tagSize.Width, y);
                 }
             }

@@ -502,9 +502,9 @@ namespace GarlaVik.WM
 
         private void AdControl_Click(object sender, EventArgs e)
         {
-            // A click counts only when the impression report returns true. The control then stays
+            // A click counts only when the click report returns true. The control then stays
             // disabled until AdManager raises ClickCompleted.
-            if (currentAd != null && currentAd.ReportImpression())
+            if (currentAd != null && currentAd.ReportClick())
             {
                 Enabled = false;
                 clickPending = true;

@@ -30,7 +30,7 @@ namespace GarlaVik.WM.Net
         /// <summary>
         /// The network's name, as the server's last ad answer gave it.
         /// </summary>
-        public static string EQAVqtDEd = string.Empty;
+        public static string NetworkName = string.Empty;
 
         public static event EventHandler ClickCompleted;
         public static event EventHandler<ConnectFailEventArgs> ConnectFailed;
@@ -73,7 +73,7 @@ namespace GarlaVik.WM.Net
                 Raise(GetAdFailed, answer["Message"]);
                 return AdRequestResult.Success;
             }
-            EQAVqtDEd = Value(answer, "Network");
+            NetworkName = Value(answer, "Network");
             ad = new AdContent();
             ad.Headline = Value(answer, "Headline");
             ad.Caption = Value(answer, "Caption");
@@ -88,7 +88,7 @@ namespace GarlaVik.WM.Net
         /// <summary>
         /// Reports an impression; true when the server accepts it.
         /// </summary>
-        internal static bool JWifHNHNs(AdContent ad)
+        internal static bool ReportImpression(AdContent ad)
         {
             Dictionary<string, string> answer = Report("show", ad);
             if (answer == null)
@@ -107,7 +107,7 @@ namespace GarlaVik.WM.Net
         /// Reports a click; once the server accepts it, the ad's link is opened on a background
         /// thread, and ClickCompleted follows.
         /// </summary>
-        internal static bool I1Eoa1a5x(AdContent ad)
+        internal static bool ReportClick(AdContent ad)
         {
             Dictionary<string, string> answer = Report("click", ad);
             if (answer == null)
