@@ -64,7 +64,7 @@ namespace AdModel
         /// <summary>
         /// True for a null or empty caption, false when caption text is present.
         /// </summary>
-        public bool HasCaption()
+        public bool IsCaptionEmpty()
         {
             if (caption == null)
             {
@@ -152,12 +152,11 @@ namespace AdModel
         }
 
         /// <summary>
-        /// Returns null whenever HasCaption is false, so an ad with caption text never gets a
-        /// primary image.
+        /// Returns null for an ad with caption text, which never gets a primary image.
         /// </summary>
         public System.Drawing.Image LoadPrimaryImage()
         {
-            if (!HasCaption())
+            if (!IsCaptionEmpty())
             {
                 return null;
             }
@@ -171,10 +170,6 @@ namespace AdModel
 
             try
             {
-                // This Uri is built but the request below is created from the raw imageUrl string.
-                System.Uri uri = new System.Uri(ImageUrl,
-                    UriKind.RelativeOrAbsolute);
-
                 System.Net.HttpWebRequest request = System.Net.WebRequest.Create(
                     imageUrl) as System.Net.HttpWebRequest;
                 if (request != null)

@@ -310,11 +310,11 @@ namespace AdOverlay
 			float width =100;
 			bool isOK=false;
 			#region 比较文字长度
-			// Scrolling is only considered when HasCaption is false and the caption is non-empty.
+			// Scrolling is only considered when the caption is non-empty.
 			// The caption overflows when its width plus a square as wide as the control's height
 			// is wider than the control. For example, height 40, width 300 and caption 280 give
 			// 320 > 300, so the caption scrolls.
-			if(!adContent.HasCaption() && adContent.Caption !=null && adContent.Caption.Length>0)
+			if(!adContent.IsCaptionEmpty() && adContent.Caption !=null && adContent.Caption.Length>0)
 			{
 				UpdateCaptionSize();
 				System.Drawing.SizeF size = captionSize;
@@ -434,7 +434,7 @@ namespace AdOverlay
 				FillBackground(g);
 				int height = ControlHeight();
 				int width = ControlWidth();
-				if(adContent.HasCaption())
+				if(adContent.IsCaptionEmpty())
 				{
 					if(adContent.LoadPrimaryImage() != null)
 						g.DrawImage(adContent.LoadPrimaryImage(),0,0,new System.Drawing.Rectangle(0,0,adContent.LoadPrimaryImage().Width,adContent.LoadPrimaryImage().Height), System.Drawing.GraphicsUnit.Pixel);

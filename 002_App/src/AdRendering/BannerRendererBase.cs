@@ -29,9 +29,8 @@ namespace AdRendering
 
             int x = margin, y = margin;
 
-            // HasCaption returns true when the caption is null or empty, so this branch is taken
-            // for ads without caption text.
-            if (ad.HasCaption())
+            // This branch is taken for ads without caption text.
+            if (ad.IsCaptionEmpty())
             {
                 // LoadPrimaryImage may download on first call and returns the cached image
                 // afterwards, so the repeated calls here cost only one fetch.
