@@ -5,6 +5,6 @@ namespace App.Fluent
         /// <summary>
         /// Takes a ConfigNode and returns IChainable, so Attach calls can be chained.
         /// </summary>
-        IChainable Attach(App.Configuration.ConfigNode schemeName);
+        IChainable Attach(App.Configuration.ConfigNode node);
     }
 }

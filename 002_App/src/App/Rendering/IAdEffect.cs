@@ -4,11 +4,11 @@ namespace App.Rendering
 {
     internal interface IAdEffect
     {
-        void Render(int x, int y, Image image, System.Drawing.Graphics imgGraphics);
+        void Render(int step, int stepCount, Image image, System.Drawing.Graphics graphics);
 
         /// <summary>
-        /// Here bounds is an AdModel.AdContent; the drawing area arrives separately as rectangle.
+        /// Lays out the ad in bounds, margin pixels in from its edges.
         /// </summary>
-        void DrawBanner(int type, AdModel.AdContent bounds, Rectangle rectangle, System.Drawing.Graphics imgGraphics, Font fontMe, Font fontThis, System.Drawing.Brush brush);
+        void DrawBanner(int margin, AdModel.AdContent ad, Rectangle bounds, System.Drawing.Graphics graphics, Font titleFont, Font smallFont, System.Drawing.Brush brush);
     }
 }
