@@ -59,9 +59,9 @@ namespace AdOverlay
 				textBrush = new System.Drawing.SolidBrush(TextColor());
 			else
 			{
-				System.Drawing.Color o=TextColor();
-				if(o!=textBrush.Color)	//重新建立
-					textBrush = new System.Drawing.SolidBrush(o);
+				System.Drawing.Color color=TextColor();
+				if(color!=textBrush.Color)	//重新建立
+					textBrush = new System.Drawing.SolidBrush(color);
 			}
 			return textBrush;
 		}
@@ -308,7 +308,7 @@ namespace AdOverlay
 				return;
 			int step =0;
 			float width =100;
-			bool isOK=false;
+			bool captionOverflows=false;
 			#region 比较文字长度
 			// Scrolling is only considered when the caption is non-empty.
 			// The caption overflows when its width plus a square as wide as the control's height
@@ -317,11 +317,10 @@ namespace AdOverlay
 			if(!adContent.IsCaptionEmpty() && adContent.Caption !=null && adContent.Caption.Length>0)
 			{
 				UpdateCaptionSize();
-				System.Drawing.SizeF size = captionSize;
-				if(ControlHeight() + size.Width > ControlWidth())
+				if(ControlHeight() + captionSize.Width > ControlWidth())
 				{
-					width = size.Width;
-					isOK =true;
+					width = captionSize.Width;
+					captionOverflows =true;
 				}
 			}
 			#endregion
@@ -372,7 +371,7 @@ namespace AdOverlay
 			if(currentState == RenderState.Loading)
 				return;
 			//不需要滚动其他进行图片盖像
-			if(isOK)
+			if(captionOverflows)
 			{
 				currentState = RenderState.Scrolling;
 				ScrollCaption(width);
@@ -522,7 +521,6 @@ namespace AdOverlay
 					}
 					int x=0;
 					// The strip is placed at x = control height, just right of the icon square.
-					int width = ControlHeight();
 					// The number of frames is about textWidth / 5 + 1. For example, a 280 px
 					// caption takes 57 frames, about 8.5 s at 150 ms.
 					while(currentState == RenderState.Scrolling && isRunning &&x<= bmp.Width)
@@ -533,13 +531,13 @@ namespace AdOverlay
 							int iconSize = OverlayBuffer().Height-Padding*2;
 							if(adContent.LoadFallbackImage() != null)
 								g2.DrawImage(adContent.LoadFallbackImage(),new System.Drawing.Rectangle(Padding,Padding,iconSize,iconSize),new System.Drawing.Rectangle(0,0,adContent.LoadFallbackImage().Width,adContent.LoadFallbackImage().Height), System.Drawing.GraphicsUnit.Pixel);
-							g2.DrawImage(bmp,width,0,new System.Drawing.Rectangle(x,0,bmp.Width-x,bmp.Height),System.Drawing.GraphicsUnit.Pixel);
+							g2.DrawImage(bmp,controlHeight,0,new System.Drawing.Rectangle(x,0,bmp.Width-x,bmp.Height),System.Drawing.GraphicsUnit.Pixel);
 							x+=5;
 							System.Drawing.SizeF s = g2.MeasureString(adContent.Caption,TextFont());
 							int y=0;
 							System.Drawing.SizeF s2 = g2.MeasureString(AdManager.NetworkName,smallFont);
 							#region 如果区域足够则显示公司名
-							if(width - Convert.ToInt32(s.Height) - Padding*3 >s2.Height)
+							if(controlHeight - Convert.ToInt32(s.Height) - Padding*3 >s2.Height)
 							{
 								y = controlHeight-Padding;
 								y -= Convert.ToInt32(s2.Height);
