@@ -5,7 +5,7 @@ Public Class fmShowInfo
         InitializeComponent()
     End Sub
 
-    Private Sub fmShowBus_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub fmShowInfo_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         '加载广告
         label_Info.BackColor = System.Drawing.Color.White
